@@ -1,0 +1,4 @@
+Namespace Global.WELNONO.BRValidation
+    Public Class ClsBRValidation
+    End Class
+End Namespace
