@@ -91,6 +91,7 @@ Public Class DAL_DocType
     Public Function FnGetHist(ByVal strunqid As String, ByVal strPKID As String) As String()
         'MAINTENANCE -- THERE IS NO USE OF CONTROLID
         intResult = -1
+        p_Result = 0
         DSObj = New DataSet
         Dim cn As New SqlConnection
         Try

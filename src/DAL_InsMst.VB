@@ -46,6 +46,7 @@ Public Class DAL_InsMst
    End Function
    Public Function FnGetHist(ByVal strunqid As String, ByVal strPKID As String) As String()
        intResult = -1
+       p_Result = 0
        DSObj = New DataSet
        Dim cn As New SqlConnection
 
