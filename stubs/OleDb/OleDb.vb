@@ -103,13 +103,12 @@ Namespace System.Data.OleDb
             Dim sheet As DataTable = Connection.Sheets.Tables(m.Groups(2).Value)
             If sheet Is Nothing Then Throw New InvalidOperationException("'" & m.Groups(2).Value & "$' is not a valid name.")
             Dim result As DataTable = sheet.Clone()
+            Const Literal As String = "'((?:[^']|'')*)'\s+As\s+(\w+)"
+            If Not Regex.IsMatch(m.Groups(1).Value, "^\*(\s*,\s*" & Literal & ")*$", RegexOptions.IgnoreCase) Then Throw New NotSupportedException("Select list not supported: " & m.Groups(1).Value)
             Dim constants As New List(Of Object)
-            For Each item As Match In Regex.Matches(m.Groups(1).Value, "\s*('(?:[^']|'')*'\s+As\s+\w+|\*)\s*(,|$)", RegexOptions.IgnoreCase)
-                Dim c As Match = Regex.Match(item.Groups(1).Value, "^'((?:[^']|'')*)'\s+As\s+(\w+)$", RegexOptions.IgnoreCase)
-                If c.Success Then
-                    result.Columns.Add(c.Groups(2).Value, GetType(Object))
-                    constants.Add(c.Groups(1).Value.Replace("''", "'"))
-                End If
+            For Each c As Match In Regex.Matches(m.Groups(1).Value, Literal, RegexOptions.IgnoreCase)
+                result.Columns.Add(c.Groups(2).Value, GetType(Object))
+                constants.Add(c.Groups(1).Value.Replace("''", "'"))
             Next
             Dim named As New List(Of String)
             If m.Groups(3).Success Then

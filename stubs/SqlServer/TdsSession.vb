@@ -42,6 +42,7 @@ Friend Class TdsSession
                         Case Else : Throw New NotSupportedException("TDS message type " & type & " is not supported")
                     End Select
                 Catch ex As Exception
+                    Console.Error.WriteLine(ex.Message)
                     w = New BinaryWriter(New MemoryStream)
                     ErrorToken(w, ex.Message)
                     Done(w, &HFD, &H2, 0)
