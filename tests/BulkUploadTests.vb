@@ -32,6 +32,14 @@ Public Class BulkUploadTests
     End Sub
 
     <Fact>
+    Public Sub ARefusedBulkCopyAnswersZeroAndWritesNothing()
+        Dim path As String = IO.Path.Combine(AppContext.BaseDirectory, "data", "pdc.xls")
+        Assert.Equal("0", New DAL_LonBulkUpload().FnInsertPDCData(Request, path, "1", "CYC1", "not a date", "a.xls")(0))
+        Assert.Equal("0", New DAL_LON_SQFA().FnInsertData(Request, path, "1", "CYC1", "not a date", "a.xls")(0))
+        Assert.Equal({"0|0"}, Db.Rows("SELECT (SELECT count(*) FROM Lon_tBulkUpld), (SELECT count(*) FROM Lon_tSQFA)"))
+    End Sub
+
+    <Fact>
     Public Sub AnEmptyPathAnswersZeroAndWritesNothing()
         Assert.Equal("0", New DAL_LonBulkUpload().FnInsertPDCData(Request, "", "1", "CYC1", "2026-12-16", "a.xls")(0))
         Assert.Equal("0", New DAL_LON_SQFA().FnInsertData(Request, "", "1", "CYC1", "2026-12-16", "a.xls")(0))
