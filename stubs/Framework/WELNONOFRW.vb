@@ -5,9 +5,7 @@ Namespace WELNONOFRW.FRW.TTXMLMessage
     Public Class clsXMLMessage
         ''' <summary>Reads the request XML into ds, and gives Coln one collection per table: its first row's values by column name.</summary>
         Public Function FuncGetXMLString(ByVal strXml As String, ByRef Coln() As Collection, ByRef ds As DataSet, ByRef strErrMsg As String, ByVal strSchema As String) As Boolean
-            ds = New DataSet
-            If strSchema <> "" Then ds.ReadXmlSchema(New StringReader(strSchema))
-            ds.ReadXml(New StringReader(strXml))
+            ds = New TTDeveloper.StrManip().fnXMLToDS(strXml, strSchema)
             ReDim Coln(ds.Tables.Count - 1)
             For i As Integer = 0 To ds.Tables.Count - 1
                 Coln(i) = New Collection
