@@ -18,22 +18,15 @@ Namespace WELNONOFRW.FRW.TTXMLMessage
             Return True
         End Function
 
-        ''' <summary>Writes Coln's values back into the first row of each table and gives the XML.</summary>
+        ''' <summary>The request that FuncGetXMLString read into ds, as XML again.</summary>
         Public Function FuncSetXMLString(ByVal Coln() As Collection, ByVal ds As DataSet, ByRef strErrMsg As String) As String
-            For i As Integer = 0 To ds.Tables.Count - 1
-                If ds.Tables(i).Rows.Count > 0 Then
-                    For Each col As DataColumn In ds.Tables(i).Columns
-                        ds.Tables(i).Rows(0)(col) = Coln(i)(col.ColumnName)
-                    Next
-                End If
-            Next
             Return ds.GetXml()
         End Function
 
         ''' <summary>Appends one MESSAGE element to the ERRMSG document and returns it.</summary>
         Public Function FuncAppendMessage(ByVal strErrMsg As String, ByVal strCode As String, ByVal strType As String, ByVal strText As String, ByVal strParam As String) As String
             Dim doc As New Xml.XmlDocument
-            doc.LoadXml(If(strErrMsg = "", "<ERRMSG></ERRMSG>", strErrMsg))
+            doc.LoadXml(strErrMsg)
             Dim msg As Xml.XmlElement = doc.DocumentElement.AppendChild(doc.CreateElement("MESSAGE"))
             For Each part As String() In {({"CODE", strCode}), ({"TYPE", strType}), ({"TEXT", strText}), ({"PARAM", strParam})}
                 msg.AppendChild(doc.CreateElement(part(0))).InnerText = part(1)
