@@ -105,7 +105,7 @@ Public Class DAL_LON_SQFA
                 ' Doubling quotes keeps a value such as O'Neil inside its literal as O''Neil.
                 ' Each row gets the file name, cycle, value date and Status '0' as extra
                 ' columns. The data must be on a sheet named Sheet1.
-                Dim Sqlstr As String = "SELECT *,'" & Replace(filename, "'", "''") & "' As FileName ,'" & Replace(CycleId, "'", "''") & "' as CycleId,'" & Replace(valuedt, "'", "''") & "' as ValueDt ,'0' as Status   FROM [Sheet1$]  where [Amount]<>Null OR   [Branch]<>Null "
+                Dim Sqlstr As String = "SELECT *,'" & Replace(filename, "'", "''") & "' As FileName ,'" & Replace(CycleId, "'", "''") & "' as CycleId,'" & Replace(valuedt, "'", "''") & "' as ValueDt ,'0' as Status   FROM [Sheet1$]  where [Amount] Is Not Null OR   [Branch] Is Not Null "
                 Dim cmd As New OleDbCommand(Sqlstr, cn)
 
                 Using dr As Common.DbDataReader = cmd.ExecuteReader()

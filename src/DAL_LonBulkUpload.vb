@@ -103,7 +103,7 @@ Public Class DAL_LonBulkUpload
                 ' FileName, CycleId and ValueDt are added as constant columns on every row. Single
                 ' quotes in them are doubled so that, for example, O'Neil.xls becomes the literal
                 ' 'O''Neil.xls'. The sheet must be named Sheet1.
-                Strquery = "SELECT *,'" & Replace(filename, "'", "''") & "' As FileName ,'" & Replace(CycleId, "'", "''") & "' as CycleId," & "'" & Replace(valuedt, "'", "''") & "' as ValueDt   FROM [Sheet1$]  where [Amount]<>Null OR  [Consumercode]<>Null OR [Branch]<>Null OR [CustomerName]<>Null "
+                Strquery = "SELECT *,'" & Replace(filename, "'", "''") & "' As FileName ,'" & Replace(CycleId, "'", "''") & "' as CycleId," & "'" & Replace(valuedt, "'", "''") & "' as ValueDt   FROM [Sheet1$]  where [Amount] Is Not Null OR  [Consumercode] Is Not Null OR [Branch] Is Not Null OR [CustomerName] Is Not Null "
 
                 Dim Cmd As New OleDbCommand(Strquery, CnOleDB)
                 Using sdReader As OleDbDataReader = Cmd.ExecuteReader

@@ -93,8 +93,9 @@ Namespace System.Data.OleDb
         End Sub
 
         ''' <summary>
-        ''' SELECT *, 'literal' As Name, ... FROM [Sheet$] [WHERE [Col]&lt;&gt;Null OR ...]: every column of the
-        ''' sheet plus the constant columns, keeping the rows where one of the named columns has a value.
+        ''' SELECT *, 'literal' As Name, ... FROM [Sheet$] [WHERE [Col] Is Not Null OR ...]: every column of
+        ''' the sheet plus the constant columns, keeping the rows where one of the named columns has a value.
+        ''' As in Jet, [Col]&lt;&gt;Null is Null and so never true.
         ''' </summary>
         Public Function ExecuteReader() As OleDbDataReader
             If Connection Is Nothing OrElse Connection.Sheets Is Nothing Then Throw New InvalidOperationException("ExecuteReader requires an open connection.")
@@ -113,14 +114,14 @@ Namespace System.Data.OleDb
             Dim named As New List(Of String)
             If m.Groups(3).Success Then
                 For Each cond As String In Regex.Split(m.Groups(3).Value, "\s+OR\s+", RegexOptions.IgnoreCase)
-                    Dim n As Match = Regex.Match(cond, "^\s*\[([^\]]+)\]\s*<>\s*Null\s*$", RegexOptions.IgnoreCase)
+                    Dim n As Match = Regex.Match(cond, "^\s*\[([^\]]+)\]\s*(<>\s*Null|Is\s+Not\s+Null)\s*$", RegexOptions.IgnoreCase)
                     If Not n.Success Then Throw New NotSupportedException("Condition not supported: " & cond)
                     If Not sheet.Columns.Contains(n.Groups(1).Value) Then Throw New InvalidOperationException("No value given for one or more required parameters.")
-                    named.Add(n.Groups(1).Value)
+                    If Not n.Groups(2).Value.StartsWith("<") Then named.Add(n.Groups(1).Value)
                 Next
             End If
             For Each row As DataRow In sheet.Rows
-                If named.Count = 0 OrElse named.Exists(Function(col) Not IsDBNull(row(col))) Then
+                If Not m.Groups(3).Success OrElse named.Exists(Function(col) Not IsDBNull(row(col))) Then
                     result.Rows.Add(row.ItemArray.Concat(constants).ToArray())
                 End If
             Next
