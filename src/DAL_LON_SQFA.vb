@@ -123,10 +123,11 @@ Public Class DAL_LON_SQFA
                         bulkCopy.ColumnMappings.Add("Status", "Status")
                         bulkCopy.ColumnMappings.Add("ValueDt", "ValueDt")
                         bulkCopy.DestinationTableName = "Lon_tSQFA"
+                        p_Result = 0
                         Try
                             ' p_Result becomes -1 only after WriteToServer returns. If it
-                            ' throws, the message is shown and not rethrown, so p_Result keeps
-                            ' whatever it held before.
+                            ' throws, the message is shown and not rethrown, so p_Result stays
+                            ' 0 and the call answers "0".
                             bulkCopy.WriteToServer(dr)
                             dr.Close()
                             p_Result = -1

@@ -121,11 +121,12 @@ Public Class DAL_LonBulkUpload
                         bulkinsert.ColumnMappings.Add("ValueDt", "ValueDt").ToString
                         bulkinsert.DestinationTableName = "Lon_tBulkUpld"
 
+                        p_Result = 0
                         Try
 
                             ' Rows stream from the OLE DB reader straight to the server without
                             ' being buffered in memory. p_Result is set to -1 only after
-                            ' WriteToServer returns.
+                            ' WriteToServer returns, and stays 0 when it throws.
                             bulkinsert.WriteToServer(sdReader)
                             sdReader.Close()
                             p_Result = -1

@@ -32,10 +32,14 @@ Public Class BulkUploadTests
     End Sub
 
     <Fact>
-    Public Sub ARefusedBulkCopyAnswersZeroAndWritesNothing()
+    Public Sub ARefusedBulkCopyAnswersZeroAndWritesNothingAfterAnUpload()
         Dim path As String = IO.Path.Combine(AppContext.BaseDirectory, "data", "pdc.xls")
-        Assert.Equal("0", New DAL_LonBulkUpload().FnInsertPDCData(Request, path, "1", "CYC1", "not a date", "a.xls")(0))
-        Assert.Equal("0", New DAL_LON_SQFA().FnInsertData(Request, path, "1", "CYC1", "not a date", "a.xls")(0))
+        Dim pdc As New DAL_LonBulkUpload, sqfa As New DAL_LON_SQFA
+        Assert.Equal("-1", pdc.FnInsertPDCData(Request, path, "1", "CYC1", "2026-12-16", "a.xls")(0))
+        Assert.Equal("-1", sqfa.FnInsertData(Request, path, "1", "CYC1", "2026-12-16", "a.xls")(0))
+        Db.Exec("TRUNCATE Lon_tBulkUpld, Lon_tSQFA")
+        Assert.Equal("0", pdc.FnInsertPDCData(Request, path, "1", "CYC1", "not a date", "a.xls")(0))
+        Assert.Equal("0", sqfa.FnInsertData(Request, path, "1", "CYC1", "not a date", "a.xls")(0))
         Assert.Equal({"0|0"}, Db.Rows("SELECT (SELECT count(*) FROM Lon_tBulkUpld), (SELECT count(*) FROM Lon_tSQFA)"))
     End Sub
 
