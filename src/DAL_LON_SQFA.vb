@@ -68,8 +68,8 @@ Public Class DAL_LON_SQFA
     ''' 12.0.
     ''' </summary>
     Public Function FnInsertData(ByVal strXml As String, ByVal filepath As String, ByVal flag As String, ByVal CycleId As String, ByVal valuedt As String, ByVal filename As String) As String()
+        Dim cn As New System.Data.OleDb.OleDbConnection
         Try
-            Dim cn As New System.Data.OleDb.OleDbConnection
             ' An empty filepath skips the import and returns "0" in element 0.
             If Not filepath = "" Then
                 Dim colParam As New Collection
@@ -153,7 +153,8 @@ Public Class DAL_LON_SQFA
             Return StrLclRet
         Catch ex As Exception
             Throw
-
+        Finally
+            cn.Close()
         End Try
 
     End Function

@@ -64,8 +64,8 @@ Public Class DAL_LonBulkUpload
         Dim Strquery As String
 
 
+        Dim CnOleDB As New OleDbConnection
         Try
-            Dim CnOleDB As New OleDbConnection
             If filepath <> "" Then
 
                 Dim ColParam As New Collection
@@ -156,6 +156,7 @@ Public Class DAL_LonBulkUpload
         Catch
             Throw
         Finally
+            CnOleDB.Close()
         End Try
     End Function
 
