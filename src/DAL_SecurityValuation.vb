@@ -50,7 +50,7 @@ Public Class DAL_SecurityValuation
     End Function
     ''' <summary>
     ''' Loads valuation history for strpkid on its own connection. Element 0 is "-1" and element 1
-    ''' holds the XML when rows are found.
+    ''' holds the XML when rows are found. Otherwise element 0 is "0" and element 1 is empty.
     ''' </summary>
     Public Function FnGetHist(ByVal strpkid As String) As String()
 
@@ -90,8 +90,13 @@ Public Class DAL_SecurityValuation
             If Not (p_Result = -1) Then
 
                 intResult = 0
-                ds.Tables("MsgTable").Columns.Add("BR_Exceptions", Type.GetType("System.String"))
+                If ds.Tables("MsgTable") Is Nothing Then
+                    ds.Tables.Add("MsgTable").Rows.Add()
+                    ds.Tables("MsgTable").Columns.Add("BR_Exceptions", Type.GetType("System.String"))
+                End If
                 ds.Tables("MsgTable").Rows(0)("BR_Exceptions") = "1002"
+                StrLclRet(0) = "0"
+                StrLclRet(1) = ""
 
             Else
                 StrLclRet(0) = "-1"
@@ -103,9 +108,10 @@ Public Class DAL_SecurityValuation
             Throw
 
         Finally
-            ' Cleared in Finally so the field does not keep the dataset, even when the call
-            ' throws.
+            ' Cleared in Finally so the field does not keep the dataset, and the connection is
+            ' closed, even when the call throws.
             DSObj = Nothing
+            cnHist.Close()
         End Try
     End Function
     Public Property ScrXmlSchema() As String

@@ -64,10 +64,21 @@ Public Class StoredProcedureTests
     <Fact>
     Public Sub SecurityValuationHistoryOnItsOwnConnection()
         Db.Exec("INSERT INTO LON_tSecDetl_H VALUES (5, 250000, 'U1')")
-        Dim ret As String() = New DAL_SecurityValuation().FnGetHist("5")
+        Dim dal As New DAL_SecurityValuation
+        Dim ret As String() = dal.FnGetHist("5")
         Assert.Equal("-1", ret(0))
         Assert.Contains("<LON_tSecDetl>", ret(1))
         Assert.Contains("250000.00", ret(1))
+        Assert.Equal({"0", "", Nothing}, dal.FnGetHist("6"))
+        Assert.Equal({"0", "", Nothing}, dal.FnGetHist("6"))
+        ' Each call's connection goes back to the pool, so repeated calls open no new ones.
+        Dim connected As Func(Of Integer) = Function() Net.NetworkInformation.IPGlobalProperties.GetIPGlobalProperties().GetActiveTcpConnections().
+            Count(Function(c) c.RemoteEndPoint.Port = 14330 AndAlso c.State = Net.NetworkInformation.TcpState.Established)
+        Dim before As Integer = connected()
+        For i As Integer = 1 To 5
+            dal.FnGetHist("5")
+        Next
+        Assert.InRange(connected() - before, 0, 1)
     End Sub
 
     <Fact>
