@@ -49,6 +49,7 @@ Public Class DAL_ViewReport
         ' with empty text.
         Try
             DSObj = objTxn.FuncSPRtnDS(strUniqueId, "RptW_sReportAllDetails")
+            p_Result = 0
             If DSObj.Tables.Count > 0 Then
                 If (DSObj.Tables(0).Rows.Count > 0) Then
                     p_Result = -1
