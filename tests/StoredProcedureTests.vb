@@ -69,6 +69,7 @@ Public Class StoredProcedureTests
         Assert.Equal("-1", ret(0))
         Assert.Contains("<LON_tSecDetl>", ret(1))
         Assert.Contains("250000.00", ret(1))
+        ' The second no-rows call finds the MsgTable that the first one made.
         Assert.Equal({"0", "", Nothing}, dal.FnGetHist("6"))
         Assert.Equal({"0", "", Nothing}, dal.FnGetHist("6"))
         ' Each call's connection goes back to the pool, so repeated calls open no new ones.
