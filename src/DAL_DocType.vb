@@ -69,8 +69,7 @@ Public Class DAL_DocType
     ''' </summary>
     Public Function FuncFetchHlvl(ByVal strunqid As String) As String
         Try
-            Dim DownLoad As DataSet = New DataSet
-            DownLoad = objTxn.FuncSPRtnDS(strunqid, "LON_sDocType_HLvl")
+            Dim DownLoad As DataSet = objTxn.FuncSPRtnDS(strunqid, "LON_sDocType_HLvl")
             FuncFetchHlvl = CStr(DownLoad.Tables(0).Rows(0).Item("doccode"))
         Catch ex As Exception
             ' Rethrows with the original stack trace.
@@ -93,12 +92,11 @@ Public Class DAL_DocType
         intResult = -1
         p_Result = 0
         DSObj = New DataSet
-        Dim cn As New SqlConnection
         Try
 
             With objTxn
                 colParam = New Collection
-                colParam.Add(strPKID, Nothing, Nothing, Nothing)
+                colParam.Add(strPKID)
                 ' Only the primary key goes into the parameter collection, and the unique id is
                 ' passed to FuncSPRtnDS on its own.
                 DSObj = .FuncSPRtnDS(strunqid, "LON_sDocType_H_SEL", colParam)

@@ -36,8 +36,7 @@ Public Class DAL_InsMst
 
    Public Function FuncFetchHlvl(ByVal strunqid As String) As String
        Try
-           Dim dssetdt As New DataSet
-           dssetdt = objTxn.FuncSPRtnDS(strunqid, "LON_sDocType_HLvl")
+           Dim dssetdt As DataSet = objTxn.FuncSPRtnDS(strunqid, "LON_sDocType_HLvl")
 
            Return dssetdt.Tables(0).Rows(0)("doccode")
        Catch ex As Exception
@@ -48,7 +47,6 @@ Public Class DAL_InsMst
        intResult = -1
        p_Result = 0
        DSObj = New DataSet
-       Dim cn As New SqlConnection
 
        Try
            With objTxn

@@ -37,8 +37,7 @@ Public Class DAL_SplRateEnt
     ''' </summary>
     Function FuncFetchHlvl(ByVal strunqid As String) As String
         Try
-            Dim dshlvl As New DataSet
-            dshlvl = objTxn.FuncSPRtnDS(strunqid, "LON_sSplRateMst_HLvl")
+            Dim dshlvl As DataSet = objTxn.FuncSPRtnDS(strunqid, "LON_sSplRateMst_HLvl")
             FuncFetchHlvl = dshlvl.Tables(0).Rows(0).Item("splrateid")
         Catch ex As Exception
             Throw
@@ -52,7 +51,6 @@ Public Class DAL_SplRateEnt
     Public Function FnGetHist(ByVal strunqid As String, ByVal pkid As String) As String()
         intResult = -1
         DSObj = New DataSet
-        Dim cnHist As New SqlConnection
         Try
             colParam = New Collection
             colparamName = New Collection

@@ -120,8 +120,8 @@ Public Class LnRephasement
     Private Function FnSetRevID(ByVal strunqid As String, ByVal strPurpose As String) As String
        
         Try
-            Dim dsSeq, dsSetSeq As New DataSet
-            Dim strNxtVal, strVal As String
+            Dim dsSeq, dsSetSeq As DataSet
+            Dim strVal As String
 
             With objSeqGen
                 dsSeq = objTheDll.fnXMLToDS(.GetNextValue(strunqid, strPurpose, ""), "")
