@@ -109,8 +109,8 @@ Public Class DAL_LON_SQFA
                 Dim cmd As New OleDbCommand(Sqlstr, cn)
 
                 Using dr As Common.DbDataReader = cmd.ExecuteReader()
-                    Dim csb As String = ObjDb1.FuncGetConnString()
-                    Using bulkCopy As SqlClient.SqlBulkCopy = New SqlClient.SqlBulkCopy(csb)
+                    Dim Connectionstring As String = ObjDb1.FuncGetConnString()
+                    Using bulkCopy As SqlClient.SqlBulkCopy = New SqlClient.SqlBulkCopy(Connectionstring)
                         ' Columns are matched by name. The sheet's header row must contain
                         ' Branch and Amount, or WriteToServer fails. Sheet columns without a
                         ' mapping are not copied.

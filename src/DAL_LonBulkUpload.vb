@@ -112,13 +112,13 @@ Public Class DAL_LonBulkUpload
                     ' Three names differ between sheet and table: CustomerName goes to Name,
                     ' Amount to Amt, and CycleId to Purpose.
                     Using bulkinsert As New SqlBulkCopy(Connectionstring)
-                        bulkinsert.ColumnMappings.Add("Consumercode", "Consumercode").ToString()
-                        bulkinsert.ColumnMappings.Add("Branch", "Branch").ToString
-                        bulkinsert.ColumnMappings.Add("CustomerName", "Name").ToString
-                        bulkinsert.ColumnMappings.Add("Amount", "Amt").ToString
-                        bulkinsert.ColumnMappings.Add("FileName", "FileName").ToString
-                        bulkinsert.ColumnMappings.Add("CycleId", "Purpose").ToString
-                        bulkinsert.ColumnMappings.Add("ValueDt", "ValueDt").ToString
+                        bulkinsert.ColumnMappings.Add("Consumercode", "Consumercode")
+                        bulkinsert.ColumnMappings.Add("Branch", "Branch")
+                        bulkinsert.ColumnMappings.Add("CustomerName", "Name")
+                        bulkinsert.ColumnMappings.Add("Amount", "Amt")
+                        bulkinsert.ColumnMappings.Add("FileName", "FileName")
+                        bulkinsert.ColumnMappings.Add("CycleId", "Purpose")
+                        bulkinsert.ColumnMappings.Add("ValueDt", "ValueDt")
                         bulkinsert.DestinationTableName = "Lon_tBulkUpld"
 
                         p_Result = 0
