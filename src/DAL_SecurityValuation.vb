@@ -62,19 +62,16 @@ Public Class DAL_SecurityValuation
 
             ' Runs first so P_CnStr and objdb are set before the connection is opened.
             FnInitComp()
-            Dim objdl As TTDataAccess.FRW.TTDataAccess.DataAccess = objdb
             colParam = New Collection
 
             colParam.Add(strpkid)
             ' The procedure runs only if the connection opens. Otherwise DSObj stays the empty
             ' dataset made above and the no-rows path is taken.
-            Dim bReturn As Boolean = objdl.FuncOpenConnection(P_CnStr, cnHist)
+            If objdb.FuncOpenConnection(P_CnStr, cnHist) Then
 
-            If bReturn = True Then
-
-                DSObj = objdl.FuncSPRtnDS(cnHist, "LON_sSecDetl_H_GetHst", colParam)
-                DsObj.DataSetName = "DETAIL"
-                Dsobj.Tables(0).TableName = "LON_tSecDetl"
+                DSObj = objdb.FuncSPRtnDS(cnHist, "LON_sSecDetl_H_GetHst", colParam)
+                DSObj.DataSetName = "DETAIL"
+                DSObj.Tables(0).TableName = "LON_tSecDetl"
             End If
 
             ' Reset on every call so an earlier result does not carry over, and -1 means rows were
