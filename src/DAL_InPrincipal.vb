@@ -135,8 +135,8 @@ Public Class DAL_InPrincipal
         ' Keeps LoadXml from resolving external DTDs or entities.
         objDoc.XmlResolver = Nothing
         objDoc.LoadXml(XMLStr)
-        Dim eleninode As XmlElement = CType(objDoc.GetElementsByTagName(TagName).Item(0), XmlElement)
-        eleninode.InnerXml = value
+        Dim xEle As XmlElement = CType(objDoc.GetElementsByTagName(TagName).Item(0), XmlElement)
+        xEle.InnerXml = value
         SetTagValue = objDoc.InnerXml
     End Function
 

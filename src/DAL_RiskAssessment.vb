@@ -122,15 +122,15 @@ Public Class DAL_RiskAssessment
     ''' <summary>
     ''' Only the first element named TagName, in document order, is changed. Value is parsed as
     ''' markup, so it must be a well-formed fragment, and a bare "&lt;" or "&amp;" fails. If the tag
-    ''' is absent, i is Nothing and the assignment throws. The whole document is returned
+    ''' is absent, xEle is Nothing and the assignment throws. The whole document is returned
     ''' re-serialised.
     ''' </summary>
     Public Function SetTagValue(ByVal XMLStr As String, ByVal TagName As String, ByVal value As String) As String
         Dim doc As New Xml.XmlDocument
-        Dim i As Xml.XmlElement
+        Dim xEle As Xml.XmlElement
         doc.LoadXml(XMLStr)
-        i = doc.GetElementsByTagName(TagName).Item(0)
-        i.InnerXml = value
+        xEle = doc.GetElementsByTagName(TagName).Item(0)
+        xEle.InnerXml = value
         SetTagValue = doc.InnerXml
     End Function
 
@@ -140,11 +140,11 @@ Public Class DAL_RiskAssessment
     ''' </summary>
     Public Function GetTagValue(ByVal Str As String, ByVal TagName As String) As String
         Dim doc As New Xml.XmlDocument
-        Dim l As Xml.XmlNodeList
+        Dim xList As Xml.XmlNodeList
         doc.LoadXml(Str)
-        l = doc.GetElementsByTagName(TagName)
-        If l.Count > 0 Then
-            GetTagValue = l(0).InnerXml
+        xList = doc.GetElementsByTagName(TagName)
+        If xList.Count > 0 Then
+            GetTagValue = xList(0).InnerXml
         Else
             GetTagValue = ""
         End If

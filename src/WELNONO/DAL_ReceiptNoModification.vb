@@ -71,14 +71,14 @@ Public Class DAL_ReceiptNoModification
 
     ''' <summary>
     ''' Sets only the first matching element, and value must be well-formed markup. An absent tag
-    ''' leaves i as Nothing and throws.
+    ''' leaves xEle as Nothing and throws.
     ''' </summary>
     Public Function SetTagValue(ByVal XMLStr As String, ByVal TagName As String, ByVal value As String) As String
         Dim doc As New Xml.XmlDocument
-        Dim i As Xml.XmlElement
+        Dim xEle As Xml.XmlElement
         doc.LoadXml(XMLStr)
-        i = doc.GetElementsByTagName(TagName).Item(0)
-        i.InnerXml = value
+        xEle = doc.GetElementsByTagName(TagName).Item(0)
+        xEle.InnerXml = value
         SetTagValue = doc.InnerXml
     End Function
 

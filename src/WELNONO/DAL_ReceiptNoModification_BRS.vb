@@ -74,10 +74,10 @@ Public Class DAL_ReceiptNoModification_BRS
     ''' </summary>
     Public Function SetTagValue(ByVal XMLStr As String, ByVal TagName As String, ByVal value As String) As String
         Dim doc As New Xml.XmlDocument
-        Dim i As Xml.XmlElement
+        Dim xEle As Xml.XmlElement
         doc.LoadXml(XMLStr)
-        i = doc.GetElementsByTagName(TagName).Item(0)
-        i.InnerXml = value
+        xEle = doc.GetElementsByTagName(TagName).Item(0)
+        xEle.InnerXml = value
         SetTagValue = doc.InnerXml
     End Function
 
