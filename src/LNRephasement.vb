@@ -82,7 +82,7 @@ Public Class LnRephasement
                                ByVal EffectDt As String, _
                                ByVal Principle As String, _
                                ByVal Interest As String, _
-                               ByVal EFIAmount As String)
+                               ByVal EMIAmount As String)
         Try
 
             Dim drDetl As DataRow
@@ -105,7 +105,7 @@ Public Class LnRephasement
                 .Item("RevYears") = TennureYear
                 .Item("PrinDue") = Principle
                 .Item("IntDue") = Interest
-                .Item("EMIAmt") = EFIAmount
+                .Item("EMIAmt") = EMIAmount
                 ' Purpose is always set to Opening, whatever the caller passes.
                 .Item("Purpose") = "Opening"
             End With
