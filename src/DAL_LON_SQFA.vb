@@ -72,9 +72,6 @@ Public Class DAL_LON_SQFA
         Try
             ' An empty filepath skips the import and returns "0" in element 0.
             If Not filepath = "" Then
-                Dim colParam As New Collection
-                Dim colparamName As New Collection
-                Dim dsData As New System.Data.DataSet
                 ' Coln is read by the lookups below, so this parse has to run first.
                 objXMLMsg.FuncGetXMLString(strXml, Coln, DS, strerrmsg, "")
                 strXml = objXMLMsg.FuncSetXMLString(Coln, DS, strerrmsg)

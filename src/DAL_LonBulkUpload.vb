@@ -68,9 +68,6 @@ Public Class DAL_LonBulkUpload
         Try
             If filepath <> "" Then
 
-                Dim ColParam As New Collection
-                Dim ColParamName As New Collection
-                Dim RecSet As New DataSet
                 ' Round-trips the request XML through a DataSet so that Coln is filled; the event
                 ' fields below are read from Coln.
                 objXMLMsg.FuncGetXMLString(strXml, Coln, DS, strerrmsg, "")  'Convert XML to Ds
