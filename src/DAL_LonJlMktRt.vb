@@ -23,9 +23,9 @@ Public Class DAL_LONJlMktRt
     Private drSqlRead As SqlDataReader
     Private cnSQL As New SqlConnection
     Private objxml As New WELNONOFRW.FRW.TTXMLMessage.clsXMLMessage                                                      ' XML Message class object
-    ' Database object
+    ' Connection object for Ole
     Private cnOLE As New OleDbConnection
-    ' Command object for Ole 
+    ' Data reader for Ole
     Private droleRead As OleDbDataReader
     Private objtdll As New WELNONOFRW.FRW.TTDeveloper.StrManip
     Private ObjTTdll As New WELNONOFRW.FRW.TTDeveloper.StrManip
