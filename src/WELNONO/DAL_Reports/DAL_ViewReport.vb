@@ -49,13 +49,14 @@ Public Class DAL_ViewReport
         ' with empty text.
         Try
             DSObj = objTxn.FuncSPRtnDS(strUniqueId, "RptW_sReportAllDetails")
-            p_Result = 0
             If DSObj.Tables.Count > 0 Then
                 If (DSObj.Tables(0).Rows.Count > 0) Then
                     p_Result = -1
                 Else
                     p_Result = 0
                 End If
+            Else
+                p_Result = 0
             End If
             ' Any p_Result other than -1 is treated as no reports.
             If Not (p_Result = -1) Then
